@@ -106,7 +106,9 @@ Public Class frmLogin
             Dim strURL As String = GetDefaultURL()
             Try
                 AddTrace("Trying to get data from ELDALIO")
-                _dataSet.ReadXml(GetURLDataBin(strURL), XmlReadMode.Auto)
+                Using data As Stream = GetURLDataBin(strURL)
+                    _dataSet.ReadXml(data, XmlReadMode.Auto)
+                End Using
                 AddTrace("Data received from ELDALIO")
                 If _dataSet.Tables.Contains("ERROR") = True Then
                     Throw New ArgumentException(_dataSet.Tables("ERROR").Rows(0)("description"))
