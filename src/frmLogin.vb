@@ -29,7 +29,7 @@ Public Class frmLogin
 
     End Sub
     Public Function GetDefaultURL() As String
-        Return "http://hidefconferencing.com/xmlapi/hscfunction.jsp?username=" & Me.txtUserName.Text.Trim & "&password=" & Me.txtPassword.Text.Trim & "&vid=100&origin=outlook"
+        Return "http://hidefconferencing.com/xmlapi/hscfunction.jsp?username=" & Uri.EscapeDataString(Me.txtUserName.Text.Trim) & "&password=" & Uri.EscapeDataString(Me.txtPassword.Text.Trim) & "&vid=100&origin=outlook"
     End Function
 
     Public Function CallByELDALIO(ByVal number As String, ByVal GroupName As String, ByVal Username As String) As Boolean
@@ -91,7 +91,7 @@ Public Class frmLogin
             Return strStream
         Catch ex As Net.WebException
             AddTrace("Error : GetURLDataBin - " & ex.Message)
-            Return strStream
+            Throw
         Catch ex As Exception
             AddTrace("Error : GetURLDataBin - " & ex.Message)
             Return strStream
@@ -126,6 +126,8 @@ Public Class frmLogin
                 If ex.Message.Trim.Length > 0 Then
                     If (MsgBox("Please try again.  We could not read your account information. Error detail : " & ex.Message, MsgBoxStyle.YesNo + MsgBoxStyle.Information) = MsgBoxResult.Yes) Then
                         LoadXML()
+                    Else
+                        switch = True
                     End If
                 Else
                     If (MsgBox("Please try again.  We could not read your account information.", MsgBoxStyle.YesNo + MsgBoxStyle.Information) = MsgBoxResult.Yes) Then
@@ -149,6 +151,8 @@ Public Class frmLogin
             If ex.Message.Trim.Length > 0 Then
                 If (MsgBox("Please try again.  We could not read your account information. Error detail : " & ex.Message, MsgBoxStyle.YesNo + MsgBoxStyle.Information) = MsgBoxResult.Yes) Then
                     LoadXML()
+                Else
+                    switch = True
                 End If
             Else
                 If (MsgBox("We could not log you in to www.hidefconferencing.com. Please enter your account information in Outlook under Manage Renveria/Options.", MsgBoxStyle.Information) = MsgBoxResult.Ok) Then switch = True
@@ -301,7 +305,9 @@ Public Class frmLogin
 
     Private Sub frmLogin_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Try
-            My.Computer.Registry.CurrentUser.CreateSubKey(regKey).SetValue("Path", AppPath.Trim)
+            Using subKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(regKey)
+                subKey.SetValue("Path", AppPath.Trim)
+            End Using
 
             _info.Dispose()
         Catch ex As Exception
@@ -461,8 +467,10 @@ Public Class frmLogin
 
         Public Sub SaveToRegistry()
             If (_userName.Trim <> "" And _password.Trim <> "") Then
-                My.Computer.Registry.CurrentUser.CreateSubKey(regKey).SetValue("UserName", _userName.Trim)
-                My.Computer.Registry.CurrentUser.CreateSubKey(regKey).SetValue("Password", _password.Trim)
+                Using subKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey(regKey)
+                    subKey.SetValue("UserName", _userName.Trim)
+                    subKey.SetValue("Password", _password.Trim)
+                End Using
             End If
         End Sub
         Public Sub AddNewSection(ByVal name As String)

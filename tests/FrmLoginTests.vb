@@ -57,7 +57,7 @@ Public Class FrmLoginTests
 
     <Fact>
     Public Sub OKSavesTheAccountToIniFileAndRegistry()
-        SignIn("mlee", "Quiet.Lake42")
+        SignIn("mlee", "Quiet&Lake+42")
         Assert.Empty(_messages)
         Assert.True(_form.IsDisposed)
         Dim text As String = File.ReadAllText(UserLoginConfigTests.IniPath)
@@ -69,7 +69,7 @@ Public Class FrmLoginTests
         Assert.Contains("Excludenumbers=8885550144, 8885550155" & vbCrLf, text)
         Dim password As String = Regex.Match(text, "Password=(.*)\r").Groups(1).Value
         Assert.NotEmpty(password)
-        Assert.DoesNotContain("Quiet.Lake42", text)
+        Assert.DoesNotContain("Quiet&Lake+42", text)
         Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(regKey)
         Assert.Equal("mlee", key.GetValue("UserName"))
         Assert.Equal(password, key.GetValue("Password"))
@@ -78,7 +78,7 @@ Public Class FrmLoginTests
 
     <Fact>
     Public Sub OKAsksForEmptyUserNameOrPassword()
-        SignIn("", "Quiet.Lake42")
+        SignIn("", "Quiet&Lake+42")
         Assert.Equal({"Please enter User Name"}, _messages)
         Assert.Same(Box("txtUserName"), _form.ActiveControl)
         SignIn("mlee", "")
@@ -89,10 +89,13 @@ Public Class FrmLoginTests
     End Sub
 
     <Fact>
-    Public Sub OKWithWrongPasswordShowsTheServiceErrorAndAsksAgain()
+    Public Sub OKWithWrongPasswordShowsTheServiceErrorAndAsksAgainOrSavesNothing()
         SignIn("mlee", "wrong", DialogResult.Yes, DialogResult.Yes, DialogResult.No)
         Assert.Equal(3, _messages.Count)
         Assert.All(_messages, Sub(m) Assert.Equal("Please try again.  We could not read your account information. Error detail : Wrong password.", m))
+        Assert.True(_form.IsDisposed)
+        Assert.DoesNotContain("UserName=mlee", File.ReadAllText(UserLoginConfigTests.IniPath))
+        Assert.Null(Registry.CurrentUser.OpenSubKey(regKey).GetValue("UserName"))
     End Sub
 
     <Fact>
@@ -101,7 +104,7 @@ Public Class FrmLoginTests
         Assert.Equal({"Please try again.  We could not read your account information.", "Please enter User Name"}, _messages)
         Assert.False(_form.IsDisposed)
         Box("txtUserName").Text = "mlee"
-        Box("txtPassword").Text = "Quiet.Lake42"
+        Box("txtPassword").Text = "Quiet&Lake+42"
         Click("btnCancel", DialogResult.No)
         Assert.True(_form.IsDisposed)
         Dim text As String = File.ReadAllText(UserLoginConfigTests.IniPath)
@@ -113,7 +116,7 @@ Public Class FrmLoginTests
     <Fact>
     Public Sub ServiceCallsAnswerOrFail()
         Box("txtUserName").Text = "mlee"
-        Box("txtPassword").Text = "Quiet.Lake42"
+        Box("txtPassword").Text = "Quiet&Lake+42"
         Assert.True(_form.CallByELDALIO("", "", ""))
         Using answer As New StreamReader(_form.GetURLDataBin(_form.GetDefaultURL()))
             Assert.Contains("<passcode>615204</passcode>", answer.ReadToEnd())
@@ -122,7 +125,7 @@ Public Class FrmLoginTests
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:9")
         Try
             Assert.False(_form.CallByELDALIO("", "", ""))
-            Assert.Null(_form.GetURLDataBin(_form.GetDefaultURL()))
+            Assert.Throws(Of WebException)(Function() _form.GetURLDataBin(_form.GetDefaultURL()))
         Finally
             WebRequest.DefaultWebProxy = proxy
         End Try
