@@ -80,7 +80,6 @@ Public Class frmLogin
         Dim objResponse As HttpWebResponse
         Dim strStream As Stream = Nothing
         objResponse = Nothing
-        Dim doc As New XmlDocument
         Try
             objRequest = CType(WebRequest.Create(URL), HttpWebRequest)
             If Len(UserName) > 0 Then
@@ -100,7 +99,6 @@ Public Class frmLogin
         End Try
     End Function
     Private Sub LoadXML()
-        Dim strFilePath As String = ""
         _dataSet = New DataSet("Directory")
         Try
             Dim strURL As String = GetDefaultURL()
